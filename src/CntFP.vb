@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' The function-key panel of the print-range screen.
+''' </summary>
+Public Class CntFP
+    Inherits System.Windows.Forms.UserControl
+
+    Public mcntFPintF_FUNC(24) As Boolean
+    Public mcntFPstrL_NAME(24) As String
+    Public mcntFPstrB_NAME(24) As String
+    Public mcntFPcolBColor(24) As Color
+    Public mcntFPcolFColor(24) As Color
+    Public mcntFPintPbar(1) As Integer
+    Public mcntFPstrMsg As String = ""
+
+    Public Sub mcntFP_Init()
+    End Sub
+
+    Public Sub cntsubFP_Disp(ByVal intMode As Integer)
+    End Sub
+End Class
