@@ -227,6 +227,7 @@ Public Class mFrmMT2302
 
         ' Loads the screen definition or creates it. On a read error the form closes.
         Call subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub
         'システムテーブル情報
         gobjSystm.subシステム_Clear_All()
         ' Row 0 of the system table is read for this company. Its 期首 and 締日 go to gobj日付管理 on
@@ -256,6 +257,7 @@ Public Class mFrmMT2302
     Private Sub FrmMT2302_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
         Dim lngIndex As Integer
+        If Me.IsDisposed Then Exit Sub
 
         ' gFrmプリント範囲 is the actual input screen. This form only hosts it and closes when the
         ' dialog returns.

@@ -34,8 +34,10 @@ Public Class StartTests
     Public Sub Load_BrokenDefinition_ShowsMessage90()
         File.WriteAllText(IniPath("MT2302_部門仕入詳細表.xml"), "<XmlData><Xml店舗>x</Xml店舗>")
         Try
-            WithMsgBoxes(Sub() StartProgram())
+            Dim frm As mFrmMT2302 = Nothing
+            WithMsgBoxes(Sub() frm = StartProgram())
             Assert.Equal(New String() {"画面定義ファイルが読み込めません。"}, MsgBoxTexts.ToArray())
+            Assert.True(frm.IsDisposed)
         Finally
             File.Delete(IniPath("MT2302_部門仕入詳細表.xml"))
         End Try
