@@ -30,7 +30,7 @@ Public Class mFrmRptPrint
                 vwrOut = New Viewer With {.Dock = DockStyle.Fill}
                 Me.Controls.Add(vwrOut)
                 vwrOut.Document = rptOut.Document
-                Me.WindowState = FormWindowState.Maximized
+                Me.Bounds = Screen.PrimaryScreen.WorkingArea
             Case 2
                 If gstrPrinterNm <> "" Then
                     rptOut.Document.Print(gstrPrinterNm)

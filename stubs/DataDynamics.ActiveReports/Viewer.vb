@@ -11,11 +11,11 @@ Namespace DataDynamics.ActiveReports
     Public Class Viewer
         Inherits UserControl
 
-        Public ReadOnly tvwMark As New TreeView With {.Dock = DockStyle.Left, .Width = 260}
-        Public ReadOnly picPage As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom, .BackColor = Color.Gray}
-        Public ReadOnly btnPrev As New Button With {.Text = "◀ 前頁", .Width = 90, .Dock = DockStyle.Left}
-        Public ReadOnly btnNext As New Button With {.Text = "次頁 ▶", .Width = 90, .Dock = DockStyle.Left}
-        Public ReadOnly lblPage As New System.Windows.Forms.Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft}
+        Private ReadOnly tvwMark As New TreeView With {.Dock = DockStyle.Left, .Width = 260}
+        Private ReadOnly picPage As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom, .BackColor = Color.Gray}
+        Private ReadOnly btnPrev As New Button With {.Text = "◀ 前頁", .Width = 90, .Dock = DockStyle.Left}
+        Private ReadOnly btnNext As New Button With {.Text = "次頁 ▶", .Width = 90, .Dock = DockStyle.Left}
+        Private ReadOnly lblPage As New System.Windows.Forms.Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft}
         Private mDocument As Document.Document
         Private mintPage As Integer
 
