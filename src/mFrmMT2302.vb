@@ -396,6 +396,8 @@ Public Class mFrmMT2302
             ' The dialog is modal. When it closes, this host form closes and Application.Run in
             ' Main returns.
             .ShowDialog()
+            ' Mono ignores Close on a disabled form, and this host is disabled by its designer.
+            Me.Enabled = True
             Me.Close()
 
         End With
