@@ -120,6 +120,8 @@ Public Class Frmプリント範囲
 
         CntHP.Location = New Point(0, 0)
         CntFP.Location = New Point(0, 560)
+        CntHP.TabStop = False
+        CntFP.TabStop = False
         Me.Controls.Add(CntHP)
         Me.Controls.Add(CntFP)
         For intI = 1 To 15
