@@ -475,7 +475,8 @@ Public Class mFrmMT2302
                 End With
                 objStreamReader.Close()
                 ' A file that cannot be read shows message 90 and closes the form instead of
-                ' falling back to defaults.
+                ' falling back to defaults. Mono ignores Close on a disabled form.
+                Me.Enabled = True
                 Me.Close()
             End Try
 
