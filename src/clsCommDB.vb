@@ -140,17 +140,57 @@ Public Class clsCommDB
     End Function
 
     ''' <summary>
-    ''' Filled by the runs issue: the save dialog.
+    ''' The save dialog: titled mstrCSV_Write_Title, opening in mstrCSV_Write_Path with the name
+    ''' mstrCSV_Write_Name and the filter mstrCSV_Write_Filter; a name without the extension
+    ''' mstrCSV_Write_Filter_Chk gets it. Sets mstrCSV_Write_File_Name, mstrCSV_Write_Path (the
+    ''' chosen folder) and mintCSV_Write_Status: 0 chosen and writable, 1 cancelled, 2 the file
+    ''' cannot be opened for writing (in use elsewhere), 9 anything else.
     ''' </summary>
     Public Sub pfcCSV_Write_Main()
-        mintCSV_Write_Status = 9
+        mstrCSV_Write_File_Name = ""
+        Try
+            Using dlg As New SaveFileDialog
+                dlg.Title = mstrCSV_Write_Title
+                dlg.InitialDirectory = mstrCSV_Write_Path
+                dlg.FileName = mstrCSV_Write_Name
+                dlg.Filter = mstrCSV_Write_Filter
+                If dlg.ShowDialog() <> DialogResult.OK Then
+                    mintCSV_Write_Status = 1
+                    Exit Sub
+                End If
+                mstrCSV_Write_File_Name = dlg.FileName
+            End Using
+            If mstrCSV_Write_File_Name.EndsWith(mstrCSV_Write_Filter_Chk, StringComparison.OrdinalIgnoreCase) = False Then
+                mstrCSV_Write_File_Name = mstrCSV_Write_File_Name & mstrCSV_Write_Filter_Chk
+            End If
+            mstrCSV_Write_Path = Path.GetDirectoryName(mstrCSV_Write_File_Name)
+            Using fs As New FileStream(mstrCSV_Write_File_Name, FileMode.OpenOrCreate, FileAccess.Write, FileShare.None)
+            End Using
+            mintCSV_Write_Status = 0
+        Catch ex As IOException
+            mintCSV_Write_Status = 2
+        Catch ex As Exception
+            mintCSV_Write_Status = 9
+        End Try
     End Sub
 
     ''' <summary>
-    ''' Filled by the runs issue: writes one text into the chosen file.
+    ''' Writes strText into mstrCSV_Write_File_Name as Shift_JIS: blnAppend False creates the file
+    ''' holding the text as given, True adds the text as one line. False when it cannot write.
     ''' </summary>
     Public Function pfcCSV_Write_Item(ByVal strPGMID As String, ByVal blnAppend As Boolean, ByVal strText As String) As Boolean
-        Return False
+        Try
+            Using sw As New StreamWriter(mstrCSV_Write_File_Name, blnAppend, Shift_JIS)
+                If blnAppend = True Then
+                    sw.Write(strText & vbNewLine)
+                Else
+                    sw.Write(strText)
+                End If
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+        Return True
     End Function
 
 End Class

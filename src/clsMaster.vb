@@ -68,9 +68,52 @@ Public Class clsBumon
     Public mintKaisya As Integer
 
     ''' <summary>
-    ''' Filled by the runs issue: adds a zero row for each department in range.
+    ''' Adds to dtb (keyed by TENPO and BUMON) a zero row for each department of mintKaisya in
+    ''' range, with its DBNRI and BUNRI: for each store in range when blnTenpo is True, and under
+    ''' store 99999 when blnAllTenpo is True. Keys already in dtb are left as they are.
     ''' </summary>
     Public Function FncBUMON_DataTable_Get_A(ByVal dtb As DataTable, ByVal blnTenpo As Boolean, ByVal blnAllTenpo As Boolean, ByVal lngTenpoFrom As Long, ByVal lngTenpoTo As Long, ByVal lngBumonFrom As Long, ByVal lngBumonTo As Long) As Boolean
+        Dim dtbBumon As New DataTable
+        Dim lstTenpo As New List(Of Integer)
+        Dim rowIns As DataRow
+
+        Using cmd As New NpgsqlCommand("SELECT BUMON, DBNRI, BUNRI FROM BUMON WHERE KAISYA = @KAISYA AND BUMON BETWEEN @FROM AND @TO ORDER BY BUMON", mcnnMate)
+            cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
+            cmd.Parameters.AddWithValue("FROM", lngBumonFrom)
+            cmd.Parameters.AddWithValue("TO", lngBumonTo)
+            Using da As New NpgsqlDataAdapter(cmd)
+                da.Fill(dtbBumon)
+            End Using
+        End Using
+
+        If blnTenpo = True Then
+            Using cmd As New NpgsqlCommand("SELECT TENPO FROM TENPO WHERE KAISYA = @KAISYA AND TENPO BETWEEN @FROM AND @TO ORDER BY TENPO", mcnnMate)
+                cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
+                cmd.Parameters.AddWithValue("FROM", lngTenpoFrom)
+                cmd.Parameters.AddWithValue("TO", lngTenpoTo)
+                Using dr As NpgsqlDataReader = cmd.ExecuteReader()
+                    While dr.Read()
+                        lstTenpo.Add(CInt(dr("TENPO")))
+                    End While
+                End Using
+            End Using
+        End If
+        If blnAllTenpo = True Then
+            lstTenpo.Add(99999)
+        End If
+
+        For Each intTenpo As Integer In lstTenpo
+            For Each rowBumon As DataRow In dtbBumon.Rows
+                If dtb.Rows.Find(New Object() {intTenpo, rowBumon("BUMON")}) Is Nothing Then
+                    rowIns = dtb.NewRow
+                    rowIns("TENPO") = intTenpo
+                    rowIns("BUMON") = rowBumon("BUMON")
+                    rowIns("DBNRI") = rowBumon("DBNRI")
+                    rowIns("BUNRI") = rowBumon("BUNRI")
+                    dtb.Rows.Add(rowIns)
+                End If
+            Next
+        Next
         Return True
     End Function
 End Class
