@@ -16,6 +16,8 @@ Public Module RunHelper
     ''' </summary>
     Public Sub SetRange(ByVal strFrom As String, ByVal strTo As String, Optional ByVal intPeriod As Integer = 6)
         With gFrmプリント範囲
+            ' The definition, as Shown hands it to the screen.
+            .gudt項目Data = gudt項目Data
             .txt店舗From.Text = "0" : .txt店舗To.Text = "99999"
             .txt大分類From.Text = "0" : .txt大分類To.Text = "9999"
             .txt分類From.Text = "0" : .txt分類To.Text = "9999"
@@ -44,6 +46,7 @@ Public Module RunHelper
     Public Sub WithDialogs(ByVal act As Action, ByVal ParamArray strFiles() As String)
         Dim quFiles As New Queue(Of String)(strFiles)
         Dim lstDone As New List(Of Form)
+        Dim dicSeen As New Dictionary(Of Form, Integer)
         MsgBoxTexts.Clear()
         Using tmr As New Timer With {.Interval = 100}
             AddHandler tmr.Tick, Sub()
@@ -60,6 +63,10 @@ Public Module RunHelper
                                                      frm.Close()
                                                  End If
                                              Case "DialogForm"
+                                                 ' Mono lists the folder on a thread that fails when the
+                                                 ' dialog closes before it is done: give it half a second.
+                                                 dicSeen(frm) = If(dicSeen.ContainsKey(frm), dicSeen(frm), 0) + 1
+                                                 If dicSeen(frm) < 5 Then Continue For
                                                  lstDone.Add(frm)
                                                  Dim dlg As Object = frm.GetType().GetField("owner", F).GetValue(frm)
                                                  Dim strFile As String = If(quFiles.Count > 0, quFiles.Dequeue(), Nothing)
