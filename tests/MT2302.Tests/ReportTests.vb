@@ -117,17 +117,30 @@ Public Class ReportTests
         Assert.Equal(2, fncGetSEQ())
     End Sub
 
+    ''' <summary>
+    ''' F5, F6 and F7 on the screen over the sample purchases of November 2026: stores 1 and 2
+    ''' and the 店舗合計, a page each.
+    ''' </summary>
     <Fact>
-    Public Sub Export_WritesPdfToChosenFile()
-        subReportData(mintRows)
+    Public Sub Keys_F5Preview_F6Print_F7Pdf()
+        Dim frm As mFrmMT2302 = StartProgram()
+        Dim strDir As String = Path.Combine(Application.StartupPath, "PRINT")
         Dim strFile As String = Path.Combine(Path.GetTempPath(), "MT2302_ReportTests.pdf")
-        File.Delete(strFile)
-        gobjCommDB.mstrCSV_Write_File_Name = strFile
-        Dim intSEQ As Integer = fncGetSEQ()
+        SetRange("2026/11/01", "2026/11/30")
 
-        fncShowReport(3)
+        WithDialogs(Sub() PressKey(frm, 5))
+        Assert.Equal(3, PreviewDocument.Pages.Count)
+
+        If Directory.Exists(strDir) Then Directory.Delete(strDir, True)
+        WithDialogs(Sub() PressKey(frm, 6))
+        Assert.Equal("印刷が終了しました。", gFrmプリント範囲.CntFP.mcntFPstrMsg)
+        Assert.Equal(3, PdfReader.Open(Directory.GetFiles(strDir).Single(), PdfDocumentOpenMode.Import).PageCount)
+
+        WithDialogs(Sub() PressKey(frm, 7))
+        Assert.Equal("処理を取り消しました。", gFrmプリント範囲.CntFP.mcntFPstrMsg)
+        File.Delete(strFile)
+        WithDialogs(Sub() PressKey(frm, 7), strFile)
         Assert.Equal(3, PdfReader.Open(strFile, PdfDocumentOpenMode.Import).PageCount)
-        Assert.Equal(intSEQ Mod 999 + 1, fncGetSEQ())
     End Sub
 
     Private Sub subSetSEQ(ByVal intSEQ As Integer)

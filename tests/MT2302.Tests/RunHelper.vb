@@ -41,8 +41,11 @@ Public Module RunHelper
 
     ''' <summary>
     ''' Runs act while a timer answers what it opens: a message box is kept in MsgBoxTexts and
-    ''' accepted (OK) or closed, a save dialog gets the next of strFiles (none left cancels it).
+    ''' accepted (OK) or closed, a save dialog gets the next of strFiles (none left cancels it),
+    ''' a preview is kept in PreviewDocument and closed.
     ''' </summary>
+    Public PreviewDocument As DataDynamics.ActiveReports.Document.Document
+
     Public Sub WithDialogs(ByVal act As Action, ByVal ParamArray strFiles() As String)
         Dim quFiles As New Queue(Of String)(strFiles)
         Dim lstDone As New List(Of Form)
@@ -62,6 +65,13 @@ Public Module RunHelper
                                                  Else
                                                      frm.Close()
                                                  End If
+                                             Case "mFrmRptPrint"
+                                                 ' The preview: its pages are kept, then it is closed.
+                                                 Dim vwrOut As DataDynamics.ActiveReports.Viewer = frm.Controls.OfType(Of DataDynamics.ActiveReports.Viewer).FirstOrDefault()
+                                                 If vwrOut Is Nothing Then Continue For
+                                                 lstDone.Add(frm)
+                                                 PreviewDocument = vwrOut.Document
+                                                 frm.Close()
                                              Case "DialogForm"
                                                  ' Mono lists the folder on a thread that fails when the
                                                  ' dialog closes before it is done: give it half a second.

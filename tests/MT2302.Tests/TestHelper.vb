@@ -12,7 +12,7 @@ Imports System.Reflection
 Public Module TestHelper
 
     ''' <summary>
-    ''' The texts of the message boxes closed by WithMsgBoxes, in order.
+    ''' The texts of the message boxes closed by WithDialogs, in order.
     ''' </summary>
     Public MsgBoxTexts As New List(Of String)
 
@@ -43,24 +43,5 @@ Public Module TestHelper
     Public Function IniPath(ByVal strName As String) As String
         Return System.IO.Path.Combine(Application.StartupPath, "INI", strName)
     End Function
-
-    ''' <summary>
-    ''' Runs act while a timer closes every message box it opens, keeping their texts.
-    ''' </summary>
-    Public Sub WithMsgBoxes(ByVal act As Action)
-        MsgBoxTexts.Clear()
-        Using tmr As New Timer With {.Interval = 100}
-            AddHandler tmr.Tick, Sub()
-                                     For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                         If frm.GetType().Name = "MessageBoxForm" Then
-                                             MsgBoxTexts.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
-                                             frm.Close()
-                                         End If
-                                     Next
-                                 End Sub
-            tmr.Start()
-            act()
-        End Using
-    End Sub
 
 End Module
