@@ -35,7 +35,7 @@ Public Class StartTests
         File.WriteAllText(IniPath("MT2302_部門仕入詳細表.xml"), "<XmlData><Xml店舗>x</Xml店舗>")
         Try
             Dim frm As mFrmMT2302 = Nothing
-            WithDialogs(Sub() frm = StartProgram())
+            WithDialogs(Sub() frm = StartProgram(True))
             Assert.Equal(New String() {"画面定義ファイルが読み込めません。"}, MsgBoxTexts.ToArray())
             Assert.True(frm.IsDisposed)
         Finally

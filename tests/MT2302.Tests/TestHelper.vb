@@ -18,9 +18,10 @@ Public Module TestHelper
 
     ''' <summary>
     ''' A new mFrmMT2302 after its Load, over fresh shared objects. The settings file of the
-    ''' output folder is put back first.
+    ''' output folder is put back first. With blnHandle its window is made before Load, as
+    ''' Application.Run makes it.
     ''' </summary>
-    Public Function StartProgram() As mFrmMT2302
+    Public Function StartProgram(Optional ByVal blnHandle As Boolean = False) As mFrmMT2302
         If mcnnMate.State <> ConnectionState.Closed Then mcnnMate.Close()
         mcnnMate = New Npgsql.NpgsqlConnection
         gobjCommDB = New clsCommDB
@@ -36,6 +37,9 @@ Public Module TestHelper
         gudtCommandData = New CommandData(5) {}
         System.IO.File.Copy(IniPath("初期設定.xml") & ".orig", IniPath("初期設定.xml"), True)
         Dim frm As New mFrmMT2302
+        If blnHandle Then
+            Dim hwnd As IntPtr = frm.Handle
+        End If
         GetType(mFrmMT2302).GetMethod("mFrmMT2302_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
         Return frm
     End Function
