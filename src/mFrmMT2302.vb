@@ -1373,6 +1373,7 @@ Public Class mFrmMT2302
                 Case 17
                     FrmMT2302_設定 = New FrmMT2302_設定()
                     FrmMT2302_設定.ShowDialog()
+                    FrmMT2302_設定.Dispose()
                     FrmMT2302_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1391,6 +1392,7 @@ Public Class mFrmMT2302
                             ' shown. Nothing is shown when the run found no rows.
                             gintPrintType = 1
                             nFLAG.ShowDialog()
+                            nFLAG.Dispose()
                             nFLAG = Nothing
                         End If
                     End If
@@ -1411,6 +1413,7 @@ Public Class mFrmMT2302
 
                             gintPrintType = 2
                             nFLAG.ShowDialog()
+                            nFLAG.Dispose()
                             nFLAG = Nothing
 
                             With gobjCommDB
@@ -1446,6 +1449,7 @@ Public Class mFrmMT2302
                             If intwk_Ret = 0 Then
                                 gintPrintType = 3
                                 nFLAG.ShowDialog()
+                                nFLAG.Dispose()
                                 nFLAG = Nothing
                             End If
                         Else
