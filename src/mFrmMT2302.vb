@@ -458,9 +458,10 @@ Public Class mFrmMT2302
         ' existing file is read as Shift_JIS.
         If File.Exists(mstrXml画面定義_File) = True Then
 
-            Dim objStreamReader As New StreamReader(mstrXml画面定義_File, Shift_JIS)
+            Dim objStreamReader As StreamReader = Nothing
 
             Try
+                objStreamReader = New StreamReader(mstrXml画面定義_File, Shift_JIS)
                 mXml画面定義 = serializer.Deserialize(objStreamReader)
                 objStreamReader.Close()
 
@@ -473,9 +474,9 @@ Public Class mFrmMT2302
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
-                objStreamReader.Close()
-                ' A file that cannot be read shows message 90 and closes the form instead of
-                ' falling back to defaults. Mono ignores Close on a disabled form.
+                If Not objStreamReader Is Nothing Then objStreamReader.Close()
+                ' A file that cannot be opened or read shows message 90 and closes the form instead
+                ' of falling back to defaults. Mono ignores Close on a disabled form.
                 Me.Enabled = True
                 Me.Close()
             End Try

@@ -38,6 +38,13 @@ Public Class StartTests
             WithDialogs(Sub() frm = StartProgram(True))
             Assert.Equal(New String() {"画面定義ファイルが読み込めません。"}, MsgBoxTexts.ToArray())
             Assert.True(frm.IsDisposed)
+
+            ' A file that another program holds open cannot be opened: the same message.
+            Using fs As New FileStream(IniPath("MT2302_部門仕入詳細表.xml"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                WithDialogs(Sub() frm = StartProgram(True))
+            End Using
+            Assert.Equal(New String() {"画面定義ファイルが読み込めません。"}, MsgBoxTexts.ToArray())
+            Assert.True(frm.IsDisposed)
         Finally
             File.Delete(IniPath("MT2302_部門仕入詳細表.xml"))
         End Try
