@@ -1327,7 +1327,7 @@ Public Class mFrmMT2302
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-        Dim nFLAG As New mFrmRptPrint
+        Dim frmRptPrint As New mFrmRptPrint
         Dim intwk_Ret As Integer
 
         Dim FrmMT2302_設定 As FrmMT2302_設定
@@ -1392,9 +1392,9 @@ Public Class mFrmMT2302
                             ' F5, F6 and F7 set gintPrintType to 1, 2 and 3 before mFrmRptPrint is
                             ' shown. Nothing is shown when the run found no rows.
                             gintPrintType = 1
-                            nFLAG.ShowDialog()
-                            nFLAG.Dispose()
-                            nFLAG = Nothing
+                            frmRptPrint.ShowDialog()
+                            frmRptPrint.Dispose()
+                            frmRptPrint = Nothing
                         End If
                     End If
 
@@ -1413,9 +1413,9 @@ Public Class mFrmMT2302
                             .CntFP.Refresh()
 
                             gintPrintType = 2
-                            nFLAG.ShowDialog()
-                            nFLAG.Dispose()
-                            nFLAG = Nothing
+                            frmRptPrint.ShowDialog()
+                            frmRptPrint.Dispose()
+                            frmRptPrint = Nothing
 
                             With gobjCommDB
                                 If .FncGET_MSG(25, 25) = True Then
@@ -1449,9 +1449,9 @@ Public Class mFrmMT2302
                             ' status 0.
                             If intwk_Ret = 0 Then
                                 gintPrintType = 3
-                                nFLAG.ShowDialog()
-                                nFLAG.Dispose()
-                                nFLAG = Nothing
+                                frmRptPrint.ShowDialog()
+                                frmRptPrint.Dispose()
+                                frmRptPrint = Nothing
                             End If
                         Else
                             With gobjCommDB
