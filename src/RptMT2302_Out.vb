@@ -537,7 +537,7 @@ Public Class RptMT2302_Out
     ''' Called once per row. Each call copies row mintI of gdtbMain into the fields and reports
     ''' EOF after the last counted row.
     ''' </summary>
-    Private Sub RptMT2302_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT2302_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         ' The data ends once every counted row has been handed over. An empty table ends the
         ' data on the first call, and no detail line is printed.
         If mintI > mintDitailMax - 1 Then
