@@ -35,7 +35,7 @@ Public Class RptMT2302_Out
     ''' filled before construction. Rows added afterwards are never fetched. Rows removed
     ''' afterwards leave FetchData asking for an index past the end.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbMain.Rows.Count
+    Private mintDetailMax As Integer = gdtbMain.Rows.Count
     Private mintMaxPage As Integer
     Private mintPage As Integer
     Private mbln1LinePrint As Boolean
@@ -530,7 +530,7 @@ Public Class RptMT2302_Out
         Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
         ' The progress bar maximum is the same row count that ends FetchData, so the bar
         ' reaches its end on the last row.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
     End Sub
 
     ''' <summary>
@@ -540,7 +540,7 @@ Public Class RptMT2302_Out
     Private Sub RptMT2302_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         ' The data ends once every counted row has been handed over. An empty table ends the
         ' data on the first call, and no detail line is printed.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -803,7 +803,7 @@ Public Class RptMT2302_Out
         ' Sorting is by POSY ascending. Rows with the same POSY keep no guaranteed order
         ' between them.
         Dim strSort As String = " POSY "
-        subdtbTilet_New_Set(dtbTitle)
+        subdtbTitle_New_Set(dtbTitle)
         ' intJ starts at -1 so that, after k rows are added, it equals k - 1, the last row
         ' index. Sub検索条件設定 uses it as its upper bound. With no conditions it stays -1 and no
         ' label slot is filled.
@@ -937,7 +937,7 @@ Public Class RptMT2302_Out
     ''' either way. The table must be empty of columns when this is called, or adding "NAME"
     ''' again fails.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))
         dtbtitle.Columns.Add("POSY", GetType(Integer))

@@ -420,15 +420,15 @@ Public Class mFrmMT2302
                 ' The first command-line argument picks 期間指定 option 1–6. A missing, non-numeric, 0
                 ' or out-of-range value falls back to option 6. Comparing a String to Nothing is
                 ' also True for "", so an empty command line lands here.
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(intI).mblnchkNm6_Chk = True
-                ElseIf IsNumeric(gudtCommandData(1).mstrConnand) = False Then
+                ElseIf IsNumeric(gudtCommandData(1).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(intI).mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(intI).mblnchkNm6_Chk = True
                 Else
 
-                    Select Case CInt(gudtCommandData(1).mstrConnand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(intI).mblnchkNm1_Chk = True
                         Case 2
@@ -630,15 +630,15 @@ Public Class mFrmMT2302
             Select Case i
 
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
 
             End Select
 

@@ -109,7 +109,7 @@ Public Module modGlobal
     End Structure
 
     Public Structure CommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     ''' <summary>
