@@ -27,7 +27,7 @@ Public Class RptMT2302_Out
     ''' Line counter for the alternating shading. The starting value 1 is replaced by 0 in
     ''' DataInitialize before any line prints.
     ''' </summary>
-    Private i As Integer = 1
+    Private mintLineCnt As Integer = 1
     Private mintGyo As Integer
     Private mintDataMax As Integer
     ''' <summary>
@@ -514,9 +514,9 @@ Public Class RptMT2302_Out
         Fields.Add("DBNRI_NM")
         Fields.Add("TENPO_CD")
         Fields.Add("TENPO_NM")
-        ' i restarts at 0 so that the first detail line of the report takes the WhiteSmoke
-        ' shade, the same as the first line after every group footer.
-        i = 0
+        ' mintLineCnt restarts at 0 so that the first detail line of the report takes the
+        ' WhiteSmoke shade, the same as the first line after every group footer.
+        mintLineCnt = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -616,14 +616,15 @@ Public Class RptMT2302_Out
             ' The store part is built from the store key text and the header name label.
             Me.Detail.AddBookmark("(店舗：" & txtTENPO_KEY.Text & ")" & lblH_TENPO_NM.Text & "\(部門：" & txtBUMON_CD.Text & ")" & txtBUMON_NM.Text)
         End If
-        ' Even i shades the line WhiteSmoke and odd i leaves it White. Because every group
-        ' footer sets i back to 0, the first line after any footer is always WhiteSmoke.
-        If i Mod 2 = 0 Then
+        ' An even mintLineCnt shades the line WhiteSmoke and an odd one leaves it White. Because
+        ' every group footer sets mintLineCnt back to 0, the first line after any footer is always
+        ' WhiteSmoke.
+        If mintLineCnt Mod 2 = 0 Then
             Detail.BackColor = Color.WhiteSmoke
         Else
             Detail.BackColor = Color.White
         End If
-        i = i + 1
+        mintLineCnt = mintLineCnt + 1
     End Sub
 
     Private Sub GrpFBUNRI_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFBUNRI.Format
@@ -634,14 +635,14 @@ Public Class RptMT2302_Out
             Me.GrpFBUNRI.AddBookmark("(店舗：" & lblH_TENPO_CD.Text & ")" & lblH_TENPO_NM.Text & "\(ｸﾞﾙｰﾌﾟ：" & txtBUNRI_CD.Text & ")" & txtBUNRI_NM.Text)
         End If
         SubプリントData_分類()
-        ' Resetting i here restarts the line shading for the next class.
-        i = 0
+        ' Resetting mintLineCnt here restarts the line shading for the next class.
+        mintLineCnt = 0
     End Sub
 
     Private Sub GrpFDBNRI_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFDBNRI.Format
         SubプリントData_大分類()
-        ' Resetting i restarts the shading after each major class.
-        i = 0
+        ' Resetting mintLineCnt restarts the shading after each major class.
+        mintLineCnt = 0
     End Sub
 
     ''' <summary>
@@ -650,8 +651,8 @@ Public Class RptMT2302_Out
     ''' </summary>
     Private Sub GrpFTENPO_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFTENPO.Format
         SubプリントData_店舗()
-        ' Resetting i restarts the shading after each store.
-        i = 0
+        ' Resetting mintLineCnt restarts the shading after each store.
+        mintLineCnt = 0
     End Sub
 
     ''' <summary>
