@@ -547,7 +547,7 @@ Public Class mFrmMT2302
 
         Dim strData() As String
 
-        gudt項目Data(0).mintHome = CInt(14)
+        gudt項目Data(0).mintHome = 14
 
         ' Rows in gudt項目Data are 0 title, 1 store, 2 年月, 3 日付, 4–6 大分類/分類/部門, 7 仕入先, 8 メーカー, 9 商品,
         ' 10 得意先, 11 担当者, 12 クラス, 13 委託, 14 レポート and 15 レジ. Other code addresses them by these
@@ -789,7 +789,6 @@ Public Class mFrmMT2302
 
     Private Sub subＣＳＶ書出処理()
 
-        Dim strReturn_Flnm As String
         Dim intReturn_Flg As Integer
 
         With gobjCommDB
@@ -812,7 +811,6 @@ Public Class mFrmMT2302
         gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
-        strReturn_Flnm = gobjCommDB.mstrCSV_Write_File_Name
         intReturn_Flg = gobjCommDB.mintCSV_Write_Status
 
         ' Only status 0 writes the file. Statuses 1 and 2 and any other value show messages 21, 22
@@ -1454,9 +1452,7 @@ Public Class mFrmMT2302
                                 frmRptPrint = Nothing
                             End If
                         Else
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            .CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
@@ -1475,7 +1471,6 @@ Public Class mFrmMT2302
                     End If
             End Select
         End With
-        e = 0
 
     End Sub
 
@@ -1694,7 +1689,6 @@ Public Class mFrmMT2302
 
     Private Function subPDFFile_Out() As Integer
 
-        Dim strReturn_Flnm As String
         Dim intReturn_Flg As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"      '2012/08/11 Add
@@ -1705,7 +1699,6 @@ Public Class mFrmMT2302
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        strReturn_Flnm = gobjCommDB.mstrCSV_Write_File_Name
         intReturn_Flg = gobjCommDB.mintCSV_Write_Status
 
         Select Case intReturn_Flg
