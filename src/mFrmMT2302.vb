@@ -254,7 +254,7 @@ Public Class mFrmMT2302
 
     End Sub
 
-    Private Sub FrmMT2302_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub mFrmMT2302_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
         Dim lngIndex As Integer
         If Me.IsDisposed Then Exit Sub

@@ -34,7 +34,7 @@ Public Class RunTests
                                      raise(1)
                                  End Sub
             tmr.Start()
-            GetType(mFrmMT2302).GetMethod("FrmMT2302_Shown", F).Invoke(frm, New Object() {frm, EventArgs.Empty})
+            GetType(mFrmMT2302).GetMethod("mFrmMT2302_Shown", F).Invoke(frm, New Object() {frm, EventArgs.Empty})
         End Using
 
         ' November 2026 of company 1 (not the row of 31 October, not company 2) against November

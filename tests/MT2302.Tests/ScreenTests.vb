@@ -6,7 +6,7 @@ Imports System.Reflection
 Imports System.Runtime.ExceptionServices
 
 ''' <summary>
-''' The print-range screen as FrmMT2302_Shown shows it: each test acts from a timer while the
+''' The print-range screen as mFrmMT2302_Shown shows it: each test acts from a timer while the
 ''' dialog is up, and F1 then closes it.
 ''' </summary>
 Public Class ScreenTests
@@ -16,7 +16,7 @@ Public Class ScreenTests
     Private Const Msg17 As String = "実行条件が正しくありません。"
 
     ''' <summary>
-    ''' Starts the program with the command line strArg, calls before, runs FrmMT2302_Shown and
+    ''' Starts the program with the command line strArg, calls before, runs mFrmMT2302_Shown and
     ''' act while the screen is up, then presses F1. Returns the host form.
     ''' </summary>
     Private Function RunScreen(ByVal strArg As String, ByVal act As Action(Of Frmプリント範囲), Optional ByVal before As Action(Of mFrmMT2302) = Nothing) As mFrmMT2302
@@ -40,7 +40,7 @@ Public Class ScreenTests
                                      End Try
                                  End Sub
             tmr.Start()
-            GetType(mFrmMT2302).GetMethod("FrmMT2302_Shown", Flags).Invoke(frm, New Object() {frm, EventArgs.Empty})
+            GetType(mFrmMT2302).GetMethod("mFrmMT2302_Shown", Flags).Invoke(frm, New Object() {frm, EventArgs.Empty})
         End Using
         If exc IsNot Nothing Then exc.Throw()
         Return frm
